@@ -1,0 +1,2 @@
+Public Class userpass
+End Class
