@@ -358,6 +358,9 @@ Public Class HomeController
         Return View()
     End Function
     Function cateringbooking() As ActionResult
+        Dim ds As New DataSet
+        ds.ReadXml(Server.MapPath("~/database/cateringtable.xml"))
+        ViewBag.numguest = ToSelectList(ds.Tables("details"), "guest", "guest")
         Return View()
     End Function
     <HttpPost()>
@@ -399,7 +402,7 @@ Public Class HomeController
                                "<eventdate>" & catering.eventdate & "</eventdate>" & newline &
                                "<time>" & catering.time & "</time>" & newline &
                                "<numguest>" & catering.numguest & "</numguest>" & newline &
-                               "<package>" & catering.package & "</package>" & newline &
+                               "<packages>" & catering.package & "</packages>" & newline &
                                "<notes>" & catering.notes & "</notes>" & newline &
                                "<status>OPEN ORDER</status>" & newline &
                                "<amount>" & Session("ttlprice").ToString & "</amount>"
@@ -459,7 +462,7 @@ Public Class HomeController
                                "<eventdate>" & catering.eventdate & "</eventdate>" & newline &
                                "<time>" & catering.time & "</time>" & newline &
                                "<numguest>" & catering.numguest & "</numguest>" & newline &
-                               "<package>" & catering.package & "</package>" & newline &
+                               "<packages>" & catering.package & "</packages>" & newline &
                                "<notes>" & catering.notes & "</notes>" & newline &
                                "<status>OPEN ORDER</status>" & newline &
                                "<amount>" & Session("ttlprice").ToString & "</amount>"
