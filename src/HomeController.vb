@@ -540,7 +540,7 @@ Public Class HomeController
         Dim myView As DataView = ds.Tables("customer").DefaultView
         myView.RowFilter = "ordernumber = '" & id & "'"
         Dim foodorders As List(Of customerinformation) = myView.ToTable.Rows.Cast(Of DataRow)().[Select](Function(r) New customerinformation() With {.ID = r("ID").ToString(), .ordernumber = r("ordernumber").ToString(), .Fullname = r("Fullname").ToString(), .Address = r("Address").ToString(), .Mobile = r("Mobile").ToString(), .email = r("email").ToString(), .Total = r("Total").ToString(), .orderdate = r("orderdate").ToString(), .deliverydate = r("deliverydate").ToString(), .deliverytime = r("deliverytime").ToString(), .orderstatus = r("orderstatus").ToString()}).ToList()
-        Dim selecteditem = foodorders.Find(Function(itemmodel) itemmodel.ID = id)
+        Dim selecteditem = foodorders.Find(Function(itemmodel) itemmodel.ordernumber = id)
         Return View(selecteditem)
     End Function
     <HttpPost()>
