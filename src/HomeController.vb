@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports System.Security
 Imports System.Web.Mvc
 Public Class HomeController
     Inherits System.Web.Mvc.Controller
@@ -68,6 +69,7 @@ Public Class HomeController
     <HttpPost()>
     <ValidateAntiForgeryToken()>
     Function ordertolist(id As String, foodqty As String, orderlist As trayoder, order As partytrays) As ActionResult
+        order = CType(ordertolist(id), ViewResult).Model
         If Session("ordernum") = Nothing Then
             Dim customerid As String
             customerid = Generatestring("5", 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
@@ -80,7 +82,7 @@ Public Class HomeController
             doc.Load(filepath)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<tag>FT</tag>" & newline &
-                               "<Item>" & order.foodname & "</Item>" & newline &
+                               "<Item>" & SecurityElement.Escape(order.foodname) & "</Item>" & newline &
                                "<Quantity>" & foodqty & "</Quantity>" & newline &
                                "<Price>" & order.foodprice & "</Price>" & newline &
                                "<Subtotal>" & total & "</Subtotal>" & newline &
@@ -94,7 +96,7 @@ Public Class HomeController
             Dim branchtable As DataView = newDataSet.Tables("Order").DefaultView
             Dim listElement As XmlElement = xmlDoc.SelectSingleNode("foodordering")
             Dim newElement As XmlElement = xmlDoc.CreateElement("Order")
-            newElement.SetAttribute("ID", branchtable.Count + 1)
+            newElement.SetAttribute("ID", branchtable.ToTable().AsEnumerable().Max(Function(r) CInt(r("ID"))) + 1)
             newElement.InnerXml = [structure]
             listElement.AppendChild(newElement)
             xmlDoc.Save(filepath)
@@ -113,7 +115,7 @@ Public Class HomeController
             doc.Load(filepath)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<tag>FT</tag>" & newline &
-                               "<Item>" & order.foodname & "</Item>" & newline &
+                               "<Item>" & SecurityElement.Escape(order.foodname) & "</Item>" & newline &
                                "<Quantity>" & foodqty & "</Quantity>" & newline &
                                "<Price>" & order.foodprice & "</Price>" & newline &
                                "<Subtotal>" & total & "</Subtotal>" & newline &
@@ -127,7 +129,7 @@ Public Class HomeController
             Dim branchtable As DataView = newDataSet.Tables("Order").DefaultView
             Dim listElement As XmlElement = xmlDoc.SelectSingleNode("foodordering")
             Dim newElement As XmlElement = xmlDoc.CreateElement("Order")
-            newElement.SetAttribute("ID", branchtable.Count + 1)
+            newElement.SetAttribute("ID", branchtable.ToTable().AsEnumerable().Max(Function(r) CInt(r("ID"))) + 1)
             newElement.InnerXml = [structure]
             listElement.AppendChild(newElement)
             xmlDoc.Save(filepath)
@@ -137,6 +139,7 @@ Public Class HomeController
         End If
     End Function
     Function foodtraycartlist(orderlist As trayoder, ttlprice As String, Fullname As String, Address As String, mobile As String, Email As String, Total As String, orderstatus As String, trxnum As String) As ActionResult
+        If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
         Dim customerid As String
         customerid = Session("ordernum").toString
         Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
@@ -152,6 +155,7 @@ Public Class HomeController
         Return View(cartitems)
     End Function
     Function removeitem(ByVal id As String) As ActionResult
+        If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
         Dim customerid As String
         customerid = Session("ordernum").toString
         Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
@@ -173,7 +177,7 @@ Public Class HomeController
             Dim doc As XmlDocument = New XmlDocument()
             doc.Load(filepath)
             Dim xmlnode As XmlNode
-            xmlnode = doc.SelectSingleNode("/foodordering" & "/Order[@ID='" & id & "']")
+            xmlnode = doc.SelectNodes("/foodordering/Order").Cast(Of XmlElement)().FirstOrDefault(Function(n) n.GetAttribute("ID") = id AndAlso n("ordernumber").InnerText = Session("ordernum"))
             If Not xmlnode Is Nothing Then
                 xmlnode.ParentNode.RemoveChild(xmlnode)
             End If
@@ -185,6 +189,7 @@ Public Class HomeController
         End Try
     End Function
     Function checkoutinfo() As ActionResult
+        If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
         Dim customerid As String
         customerid = Session("ordernum").toString
         ViewBag.ordernum = customerid
@@ -195,6 +200,7 @@ Public Class HomeController
     End Function
     <HttpPost>
     Function checkoutinfo(custinfo As customerinformation) As ActionResult
+        If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
         Dim customerid As String
         customerid = Session("ordernum").toString
         ViewBag.ordernum = customerid
@@ -205,15 +211,15 @@ Public Class HomeController
         Dim doc As XmlDocument = New XmlDocument()
         doc.Load(filepath)
         Dim newline As String = Environment.NewLine
-        Dim [structure] As String = "<ordernumber>" & custinfo.ordernumber & "</ordernumber>" & newline &
-                                  "<Fullname>" & custinfo.Fullname & "</Fullname>" & newline &
-                                  "<Address>" & custinfo.Address & "</Address>" & newline &
-                                  "<Mobile>" & custinfo.Mobile & "</Mobile>" & newline &
-                                  "<email>" & custinfo.email & "</email>" & newline &
+        Dim [structure] As String = "<ordernumber>" & SecurityElement.Escape(custinfo.ordernumber) & "</ordernumber>" & newline &
+                                  "<Fullname>" & SecurityElement.Escape(custinfo.Fullname) & "</Fullname>" & newline &
+                                  "<Address>" & SecurityElement.Escape(custinfo.Address) & "</Address>" & newline &
+                                  "<Mobile>" & SecurityElement.Escape(custinfo.Mobile) & "</Mobile>" & newline &
+                                  "<email>" & SecurityElement.Escape(custinfo.email) & "</email>" & newline &
                                   "<Total>" & totalprice & "</Total>" & newline &
                                   "<orderdate>" & Today & "</orderdate>" & newline &
-                                  "<deliverydate>" & custinfo.deliverydate & "</deliverydate>" & newline &
-                                  "<deliverytime>" & custinfo.deliverytime & "</deliverytime>" & newline &
+                                  "<deliverydate>" & SecurityElement.Escape(custinfo.deliverydate) & "</deliverydate>" & newline &
+                                  "<deliverytime>" & SecurityElement.Escape(custinfo.deliverytime) & "</deliverytime>" & newline &
                                   "<orderstatus>OPEN ORDER</orderstatus>"
         Dim xmlDoc As New XmlDocument()
         xmlDoc.Load(filepath)
@@ -228,7 +234,7 @@ Public Class HomeController
         Try
             xmlDoc.Save(filepath)
         Catch ex As Exception
-            MsgBox("Exception: " & ex.Message, MsgBoxStyle.Critical)
+            Throw
         End Try
         Session("ordernum") = customerid.ToString
         TempData("InfoMessage") = "Order submitted successfully."
@@ -236,6 +242,7 @@ Public Class HomeController
         Return RedirectToAction("foodtraymenu", "Home")
     End Function
     Function cancelorder() As ActionResult
+        If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
         Dim customerid As String
         customerid = Session("ordernum").toString
         Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
@@ -277,6 +284,7 @@ Public Class HomeController
     <HttpPost()>
     <ValidateAntiForgeryToken()>
     Function orderlist(id As String, foodqty As String, ordertolist As trayoder, order As partypackage) As ActionResult
+        order = CType(orderlist(id), ViewResult).Model
         If Session("ordernum") = Nothing Then
             Dim customerid As String
             customerid = Generatestring("5", 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
@@ -289,7 +297,7 @@ Public Class HomeController
             doc.Load(filepath)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<tag>FP</tag>" & newline &
-                               "<Item>" & order.packname & "</Item>" & newline &
+                               "<Item>" & SecurityElement.Escape(order.packname) & "</Item>" & newline &
                                "<Quantity>" & foodqty & "</Quantity>" & newline &
                                "<Price>" & order.packprice & "</Price>" & newline &
                                "<Subtotal>" & total & "</Subtotal>" & newline &
@@ -303,13 +311,13 @@ Public Class HomeController
             Dim branchtable As DataView = newDataSet.Tables("Order").DefaultView
             Dim listElement As XmlElement = xmlDoc.SelectSingleNode("foodordering")
             Dim newElement As XmlElement = xmlDoc.CreateElement("Order")
-            newElement.SetAttribute("ID", branchtable.Count + 1)
+            newElement.SetAttribute("ID", branchtable.ToTable().AsEnumerable().Max(Function(r) CInt(r("ID"))) + 1)
             newElement.InnerXml = [structure]
             listElement.AppendChild(newElement)
             Try
                 xmlDoc.Save(filepath)
             Catch ex As Exception
-                MsgBox("Exception: " & ex.Message, MsgBoxStyle.Critical)
+                Throw
             End Try
             Session("ordernum") = customerid.ToString
             TempData("InfoMessage") = "Item successfully added to cart."
@@ -326,7 +334,7 @@ Public Class HomeController
             doc.Load(filepath)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<tag>FP</tag>" & newline &
-                               "<Item>" & order.packname & "</Item>" & newline &
+                               "<Item>" & SecurityElement.Escape(order.packname) & "</Item>" & newline &
                                "<Quantity>" & foodqty & "</Quantity>" & newline &
                                "<Price>" & order.packprice & "</Price>" & newline &
                                "<Subtotal>" & total & "</Subtotal>" & newline &
@@ -340,13 +348,13 @@ Public Class HomeController
             Dim branchtable As DataView = newDataSet.Tables("Order").DefaultView
             Dim listElement As XmlElement = xmlDoc.SelectSingleNode("foodordering")
             Dim newElement As XmlElement = xmlDoc.CreateElement("Order")
-            newElement.SetAttribute("ID", branchtable.Count + 1)
+            newElement.SetAttribute("ID", branchtable.ToTable().AsEnumerable().Max(Function(r) CInt(r("ID"))) + 1)
             newElement.InnerXml = [structure]
             listElement.AppendChild(newElement)
             Try
                 xmlDoc.Save(filepath)
             Catch ex As Exception
-                MsgBox("Exception: " & ex.Message, MsgBoxStyle.Critical)
+                Throw
             End Try
             Session("ordernum") = customerid.ToString
             TempData("InfoMessage") = "Item successfully added to cart."
@@ -394,16 +402,16 @@ Public Class HomeController
             docs.Load(filepaths)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<ordernumber>" & customerid & "</ordernumber>" & newline &
-                               "<fullname>" & catering.fullname & "</fullname>" & newline &
-                               "<address>" & catering.address & "</address>" & newline &
-                               "<mobile>" & catering.mobile & "</mobile>" & newline &
-                               "<emailaddress>" & catering.emailaddress & "</emailaddress>" & newline &
+                               "<fullname>" & SecurityElement.Escape(catering.fullname) & "</fullname>" & newline &
+                               "<address>" & SecurityElement.Escape(catering.address) & "</address>" & newline &
+                               "<mobile>" & SecurityElement.Escape(catering.mobile) & "</mobile>" & newline &
+                               "<emailaddress>" & SecurityElement.Escape(catering.emailaddress) & "</emailaddress>" & newline &
                                "<orderdate>" & Today & "</orderdate>" & newline &
-                               "<eventdate>" & catering.eventdate & "</eventdate>" & newline &
-                               "<time>" & catering.time & "</time>" & newline &
-                               "<numguest>" & catering.numguest & "</numguest>" & newline &
-                               "<packages>" & catering.package & "</packages>" & newline &
-                               "<notes>" & catering.notes & "</notes>" & newline &
+                               "<eventdate>" & SecurityElement.Escape(catering.eventdate) & "</eventdate>" & newline &
+                               "<time>" & SecurityElement.Escape(catering.time) & "</time>" & newline &
+                               "<numguest>" & SecurityElement.Escape(catering.numguest) & "</numguest>" & newline &
+                               "<packages>" & SecurityElement.Escape(catering.package) & "</packages>" & newline &
+                               "<notes>" & SecurityElement.Escape(catering.notes) & "</notes>" & newline &
                                "<status>OPEN ORDER</status>" & newline &
                                "<amount>" & Session("ttlprice").ToString & "</amount>"
             Dim xmlDoc As New XmlDocument()
@@ -419,7 +427,7 @@ Public Class HomeController
             Try
                 xmlDoc.Save(filepaths)
             Catch ex As Exception
-                MsgBox("Exception: " & ex.Message, MsgBoxStyle.Critical)
+                Throw
             End Try
             Session("ordernum") = customerid.ToString
             TempData("InfoMessage") = "Booking send succesfully."
@@ -454,16 +462,16 @@ Public Class HomeController
             docs.Load(filepaths)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<ordernumber>" & customerid & "</ordernumber>" & newline &
-                               "<fullname>" & catering.fullname & "</fullname>" & newline &
-                               "<address>" & catering.address & "</address>" & newline &
-                               "<mobile>" & catering.mobile & "</mobile>" & newline &
-                               "<emailaddress>" & catering.emailaddress & "</emailaddress>" & newline &
+                               "<fullname>" & SecurityElement.Escape(catering.fullname) & "</fullname>" & newline &
+                               "<address>" & SecurityElement.Escape(catering.address) & "</address>" & newline &
+                               "<mobile>" & SecurityElement.Escape(catering.mobile) & "</mobile>" & newline &
+                               "<emailaddress>" & SecurityElement.Escape(catering.emailaddress) & "</emailaddress>" & newline &
                                "<orderdate>" & Today & "</orderdate>" & newline &
-                               "<eventdate>" & catering.eventdate & "</eventdate>" & newline &
-                               "<time>" & catering.time & "</time>" & newline &
-                               "<numguest>" & catering.numguest & "</numguest>" & newline &
-                               "<packages>" & catering.package & "</packages>" & newline &
-                               "<notes>" & catering.notes & "</notes>" & newline &
+                               "<eventdate>" & SecurityElement.Escape(catering.eventdate) & "</eventdate>" & newline &
+                               "<time>" & SecurityElement.Escape(catering.time) & "</time>" & newline &
+                               "<numguest>" & SecurityElement.Escape(catering.numguest) & "</numguest>" & newline &
+                               "<packages>" & SecurityElement.Escape(catering.package) & "</packages>" & newline &
+                               "<notes>" & SecurityElement.Escape(catering.notes) & "</notes>" & newline &
                                "<status>OPEN ORDER</status>" & newline &
                                "<amount>" & Session("ttlprice").ToString & "</amount>"
             Dim xmlDoc As New XmlDocument()
@@ -479,7 +487,7 @@ Public Class HomeController
             Try
                 xmlDoc.Save(filepaths)
             Catch ex As Exception
-                MsgBox("Exception: " & ex.Message, MsgBoxStyle.Critical)
+                Throw
             End Try
             Session("ordernum") = customerid.ToString
             TempData("InfoMessage") = "Booking send succesfully."
@@ -501,19 +509,22 @@ Public Class HomeController
         Dim usernames As String = nodes.ChildNodes(0).InnerText
         Dim passwords As String = nodes.ChildNodes(1).InnerText
         If fullname = usernames And email = passwords Then
+            Session("admin") = usernames
             TempData("InfoMessage") = "Log in successful."
             Return RedirectToAction("mydashboard", "Home")
         Else
             TempData("InfoMessage") = "Log in failed."
-            Return RedirectToAction("mydashboard", "Home")
+            Return RedirectToAction("secpassage", "Home")
         End If
     End Function
 
     Function mydashboard() As ActionResult
+        If Session("admin") Is Nothing Then Return RedirectToAction("secpassage", "Home")
         Return View()
     End Function
 
     Function foodorderdetails() As ActionResult
+        If Session("admin") Is Nothing Then Return RedirectToAction("secpassage", "Home")
         Dim filepath As String = Server.MapPath("~/database/customerinfo.xml")
         Dim ds As New DataSet
         ds.ReadXml(filepath)
@@ -523,6 +534,7 @@ Public Class HomeController
         Return View(foodorders)
     End Function
     Function foodorderlist(ByVal id As String) As ActionResult
+        If Session("admin") Is Nothing Then Return RedirectToAction("secpassage", "Home")
         Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
         Dim ds As New DataSet
         ds.ReadXml(filepath)
@@ -534,6 +546,7 @@ Public Class HomeController
 
     <HttpGet>
     Function processorder(ByVal id As String) As ActionResult
+        If Session("admin") Is Nothing Then Return RedirectToAction("secpassage", "Home")
         Dim filepath As String = Server.MapPath("~/database/customerinfo.xml")
         Dim ds As New DataSet
         ds.ReadXml(filepath)
@@ -546,6 +559,7 @@ Public Class HomeController
     <HttpPost()>
     <ValidateAntiForgeryToken()>
     Function processorder(ByVal id As String, ByVal custinfo As customerinformation) As ActionResult
+        If Session("admin") Is Nothing Then Return RedirectToAction("secpassage", "Home")
         Try
 
             Dim filepaths As String = Server.MapPath("~/database/customerinfo.xml")
@@ -573,6 +587,7 @@ Public Class HomeController
         End Try
     End Function
     Function cateringbookinglist() As ActionResult
+        If Session("admin") Is Nothing Then Return RedirectToAction("secpassage", "Home")
         Dim filepath As String = Server.MapPath("~/database/cateringpackage.xml")
         Dim ds As New DataSet
         ds.ReadXml(filepath)
@@ -582,6 +597,7 @@ Public Class HomeController
         Return View(cateringdetails)
     End Function
     Function cateringbookingdetails(ByVal id As String) As ActionResult
+        If Session("admin") Is Nothing Then Return RedirectToAction("secpassage", "Home")
         Dim filepath As String = Server.MapPath("~/database/cateringpackage.xml")
         Dim ds As New DataSet
         ds.ReadXml(filepath)

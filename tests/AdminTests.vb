@@ -1,3 +1,4 @@
+Imports System.Net.Http
 Imports Xunit
 
 <Collection("site")>
@@ -17,20 +18,34 @@ Public Class AdminTests
         Return site.Records("customerinfo.xml", "customer").Last().Element("ordernumber").Value
     End Function
 
-    <Fact>
-    Public Sub LogInTellsARightFromAWrongPassword()
+    ' A browser logged in as the admin.
+    Private Function Admin() As HttpClient
         Dim user = site.Records("userpass.xml", "user").Single().Elements().ToList()
-        Dim page = Site.Submit(site.NewClient(), "/Home/secpassage", "fullname", user(0).Value, "email", user(1).Value)
+        Dim client = site.NewClient()
+        Dim page = Site.Submit(client, "/Home/secpassage", "fullname", user(0).Value, "email", user(1).Value)
         Assert.Contains("Log in successful.", page)
         Assert.Contains("href=""/Home/foodorderdetails""", page)
         Assert.Contains("href=""/Home/cateringbookinglist""", page)
-        Assert.Contains("Log in failed.", Site.Submit(site.NewClient(), "/Home/secpassage", "fullname", user(0).Value, "email", "wrong"))
+        Return client
+    End Function
+
+    <Fact>
+    Public Sub OnlyTheRightPasswordOpensTheAdminPages()
+        Dim number = PlaceOrder()
+        Dim client = site.NewClient()
+        Dim page = Site.Submit(client, "/Home/secpassage", "fullname", "admin", "email", "wrong")
+        Assert.Contains("Log in failed.", page)
+        Assert.Contains("<h1>Log In</h1>", page)
+        Assert.Contains("<h1>Log In</h1>", Site.GetPage(client, "/Home/foodorderdetails"))
+        Assert.Contains("<h1>Log In</h1>", Site.Submit(client, "/Home/processorder/" & number, "orderstatus", "DELIVERED"))
+        Assert.Equal("OPEN ORDER", site.Records("customerinfo.xml", "customer").Last().Element("orderstatus").Value)
+        Assert.Contains(number, Site.GetPage(Admin(), "/Home/foodorderdetails"))
     End Sub
 
     <Fact>
     Public Sub OpenOrdersListAnOrderAndItsLines()
         Dim number = PlaceOrder()
-        Dim client = site.NewClient()
+        Dim client = Admin()
         Assert.Contains("href=""/Home/foodorderlist/" & number & """", Site.GetPage(client, "/Home/foodorderdetails"))
         Dim lines = Site.GetPage(client, "/Home/foodorderlist/" & number)
         Assert.Contains("Baked Macaroni Tray", lines)
@@ -40,7 +55,7 @@ Public Class AdminTests
     <Fact>
     Public Sub ProcessingAnOrderSetsItsStatusInBothFilesAndTakesItOffTheOpenList()
         Dim number = PlaceOrder()
-        Dim client = site.NewClient()
+        Dim client = Admin()
         Assert.Contains("Ana Cruz", Site.GetPage(client, "/Home/processorder/" & number))
         Dim page = Site.Submit(client, "/Home/processorder/" & number, "orderstatus", "DELIVERED")
         Assert.Contains("Order information processed successfully", page)
@@ -55,7 +70,7 @@ Public Class AdminTests
     Public Sub BookingListLeadsToTheBookingInFull()
         Site.Book(site.NewClient(), "50", "SIGNATURE")
         Dim id = site.Records("cateringpackage.xml", "package").Last().@ID
-        Dim client = site.NewClient()
+        Dim client = Admin()
         Assert.Contains("href=""/Home/cateringbookingdetails/" & id & """", Site.GetPage(client, "/Home/cateringbookinglist"))
         Dim details = Site.GetPage(client, "/Home/cateringbookingdetails/" & id)
         Assert.Contains("<td>SIGNATURE</td>", details)

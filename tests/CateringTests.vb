@@ -28,6 +28,7 @@ Public Class CateringTests
         Assert.Equal(package, booking.Element("packages").Value)
         Assert.Equal("OPEN ORDER", booking.Element("status").Value)
         Assert.Equal(price, booking.Element("amount").Value)
+        Assert.Equal("Wedding & reception", booking.Element("notes").Value)
         Assert.Contains("Booking send succesfully.", page)
         Assert.Contains("<h1>Catering</h1>", page)
     End Sub

@@ -31,6 +31,15 @@ Public Class OrderingTests
     End Sub
 
     <Fact>
+    Public Sub TheMenusSetTheNameAndPriceNotTheForm()
+        Dim client = site.NewClient()
+        Site.Submit(client, "/Home/ordertolist/3", "foodqty", "2", "foodname", "Chicken", "foodprice", "1")
+        Assert.Equal({"Fried Chicken Tray", "2", "1500", "3000"}, LastLine().Elements().Skip(1).Take(4).Select(Function(e) e.Value))
+        Site.Submit(client, "/Home/orderlist/2", "foodqty", "1", "packname", "Feast", "packprice", "1")
+        Assert.Equal({"Family Feast Pack", "1", "7500", "7500"}, LastLine().Elements().Skip(1).Take(4).Select(Function(e) e.Value))
+    End Sub
+
+    <Fact>
     Public Sub PackageMenuListsEveryPackageWithItsOrderLink()
         Dim page = Site.GetPage(site.NewClient(), "/Home/foodpacksmenu")
         For Each pack In site.Records("partypackage.xml", "Package")
@@ -71,6 +80,29 @@ Public Class OrderingTests
     End Sub
 
     <Fact>
+    Public Sub ALineAddedAfterARemovalIsTheOneThatIsRemovedNext()
+        Dim client = site.NewClient()
+        Site.Submit(client, "/Home/ordertolist/1", "foodqty", "1")
+        Dim first = LastLine().@ID
+        Site.Submit(client, "/Home/ordertolist/2", "foodqty", "1")
+        Site.Submit(client, "/Home/removeitem/" & first)
+        Site.Submit(client, "/Home/ordertolist/4", "foodqty", "1")
+        Site.Submit(client, "/Home/removeitem/" & LastLine().@ID)
+        Site.Submit(client, "/Home/orderlist/1", "foodqty", "1")
+        Dim page = Site.Submit(client, "/Home/removeitem/" & LastLine().@ID)
+        Assert.Contains("Pancit Canton Tray", page)
+        Assert.DoesNotContain("Lechon Kawali Tray", page)
+        Assert.DoesNotContain("Kiddie Party Pack", page)
+    End Sub
+
+    <Fact>
+    Public Sub CartPagesWithNoOrderLeadToTheTrayMenu()
+        For Each url In {"/Home/foodtraycartlist", "/Home/removeitem/1", "/Home/checkoutinfo", "/Home/cancelorder"}
+            Assert.Contains("<h1>Party Trays</h1>", Site.GetPage(site.NewClient(), url))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub CheckoutWritesTheCustomerWithTheOrderNumberAndTotal()
         Dim client = site.NewClient()
         Site.Submit(client, "/Home/ordertolist/2", "foodqty", "2")
@@ -79,6 +111,7 @@ Public Class OrderingTests
         Dim customer = site.Records("customerinfo.xml", "customer").Last()
         Assert.Equal(number, customer.Element("ordernumber").Value)
         Assert.Equal("Ana Cruz", customer.Element("Fullname").Value)
+        Assert.Equal("Unit 2 & 3, 1 Mabini St", customer.Element("Address").Value)
         Assert.Equal("1900", customer.Element("Total").Value)
         Assert.Equal("orderstatus", customer.Elements()(9).Name.LocalName)
         Assert.Contains("Order submitted successfully.", page)

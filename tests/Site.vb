@@ -66,11 +66,11 @@ Public Class Site
     End Function
 
     Public Shared Function Checkout(client As HttpClient) As String
-        Return Submit(client, "/Home/checkoutinfo", "Fullname", "Ana Cruz", "Address", "1 Mabini St", "Mobile", "09170000000", "email", "ana@example.com", "deliverydate", "2027-01-05", "deliverytime", "10:00")
+        Return Submit(client, "/Home/checkoutinfo", "Fullname", "Ana Cruz", "Address", "Unit 2 & 3, 1 Mabini St", "Mobile", "09170000000", "email", "ana@example.com", "deliverydate", "2027-01-05", "deliverytime", "10:00")
     End Function
 
     Public Shared Function Book(client As HttpClient, guests As String, package As String) As String
-        Return Submit(client, "/Home/cateringbooking", "fullname", "Lito Lim", "address", "9 Luna St", "mobile", "09180000000", "emailaddress", "lito@example.com", "eventdate", "2027-02-14", "time", "17:00", "numguest", guests, "package", package, "notes", "Wedding")
+        Return Submit(client, "/Home/cateringbooking", "fullname", "Lito Lim", "address", "9 Luna St", "mobile", "09180000000", "emailaddress", "lito@example.com", "eventdate", "2027-02-14", "time", "17:00", "numguest", guests, "package", package, "notes", "Wedding & reception")
     End Function
 
     Public Function Records(file As String, name As String) As List(Of XElement)

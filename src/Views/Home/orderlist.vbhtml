@@ -5,8 +5,6 @@
 @Using Html.BeginForm()
     @Html.AntiForgeryToken()
     @<p>
-        @Html.HiddenFor(Function(m) m.packname)
-        @Html.HiddenFor(Function(m) m.packprice)
         Quantity: <input type="number" name="foodqty" value="1" min="1" />
         <input type="submit" value="Add to cart" />
     </p>

@@ -4,8 +4,6 @@
 @Using Html.BeginForm()
     @Html.AntiForgeryToken()
     @<p>
-        @Html.HiddenFor(Function(m) m.foodname)
-        @Html.HiddenFor(Function(m) m.foodprice)
         Quantity: <input type="number" name="foodqty" value="1" min="1" />
         <input type="submit" value="Add to cart" />
     </p>
