@@ -7,7 +7,6 @@ Public Class HomeController
     Private Function Generatestring(length As Integer, content As Integer, casing As Integer) As String
         Dim ra As Random = New Random()
         Dim rs As Random = New Random()
-        Dim cs As Random = New Random()
         Dim toget As String = String.Empty
         Dim lowonly As String = "abcdefghijklmnopqrstuvwxyz"
         Dim uponly As String = lowonly.ToUpper()
@@ -78,8 +77,6 @@ Public Class HomeController
             Dim total As String
             total = Convert.ToDecimal(order.foodprice) * Convert.ToDecimal(foodqty).ToString
             Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
-            Dim doc As XmlDocument = New XmlDocument()
-            doc.Load(filepath)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<tag>FT</tag>" & newline &
                                "<Item>" & SecurityElement.Escape(order.foodname) & "</Item>" & newline &
@@ -111,8 +108,6 @@ Public Class HomeController
             Dim total As String
             total = Convert.ToDecimal(order.foodprice) * Convert.ToDecimal(foodqty).ToString
             Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
-            Dim doc As XmlDocument = New XmlDocument()
-            doc.Load(filepath)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<tag>FT</tag>" & newline &
                                "<Item>" & SecurityElement.Escape(order.foodname) & "</Item>" & newline &
@@ -208,8 +203,6 @@ Public Class HomeController
         ViewBag.ttlfoodprice = totalprice
         Session("ttlfoodprice") = totalprice
         Dim filepath As String = Server.MapPath("~/database/customerinfo.xml")
-        Dim doc As XmlDocument = New XmlDocument()
-        doc.Load(filepath)
         Dim newline As String = Environment.NewLine
         Dim [structure] As String = "<ordernumber>" & SecurityElement.Escape(custinfo.ordernumber) & "</ordernumber>" & newline &
                                   "<Fullname>" & SecurityElement.Escape(custinfo.Fullname) & "</Fullname>" & newline &
@@ -248,7 +241,6 @@ Public Class HomeController
         Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
         Dim doc As XmlDocument = New XmlDocument()
         doc.Load(filepath)
-        doc.SelectSingleNode("/foodordering" & "/Order[contains(ordernumber, '" & customerid & "')]")
         For Each n As XmlNode In (doc.SelectNodes("/foodordering" & "/Order[contains(ordernumber, '" & customerid & "')]"))
             doc.DocumentElement.RemoveChild(n)
         Next
@@ -293,8 +285,6 @@ Public Class HomeController
             Dim total As String
             total = Convert.ToDecimal(order.packprice) * Convert.ToDecimal(foodqty).ToString
             Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
-            Dim doc As XmlDocument = New XmlDocument()
-            doc.Load(filepath)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<tag>FP</tag>" & newline &
                                "<Item>" & SecurityElement.Escape(order.packname) & "</Item>" & newline &
@@ -330,8 +320,6 @@ Public Class HomeController
             Dim total As String
             total = Convert.ToDecimal(order.packprice) * Convert.ToDecimal(foodqty).ToString
             Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
-            Dim doc As XmlDocument = New XmlDocument()
-            doc.Load(filepath)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<tag>FP</tag>" & newline &
                                "<Item>" & SecurityElement.Escape(order.packname) & "</Item>" & newline &
@@ -398,8 +386,6 @@ Public Class HomeController
                 Session("ttlprice") = subnode.ToString
             End If
             Dim filepaths As String = Server.MapPath("~/database/cateringpackage.xml")
-            Dim docs As XmlDocument = New XmlDocument()
-            docs.Load(filepaths)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<ordernumber>" & customerid & "</ordernumber>" & newline &
                                "<fullname>" & SecurityElement.Escape(catering.fullname) & "</fullname>" & newline &
@@ -458,8 +444,6 @@ Public Class HomeController
                 Session("ttlprice") = subnode.ToString
             End If
             Dim filepaths As String = Server.MapPath("~/database/cateringpackage.xml")
-            Dim docs As XmlDocument = New XmlDocument()
-            docs.Load(filepaths)
             Dim newline As String = Environment.NewLine
             Dim [structure] As String = "<ordernumber>" & customerid & "</ordernumber>" & newline &
                                "<fullname>" & SecurityElement.Escape(catering.fullname) & "</fullname>" & newline &
@@ -565,7 +549,6 @@ Public Class HomeController
             Dim filepaths As String = Server.MapPath("~/database/customerinfo.xml")
             Dim docs As XmlDocument = New XmlDocument()
             docs.Load(filepaths)
-            Dim xmnodelist As XmlNodeList = docs.SelectNodes("/customerinformation" & "/customer")
             Dim nodes As XmlNode = docs.SelectSingleNode("/customerinformation" & "/customer[contains(ordernumber, '" & id & "')]")
             nodes.ChildNodes(9).InnerText = custinfo.orderstatus
             docs.Save(filepaths)
