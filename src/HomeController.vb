@@ -71,7 +71,7 @@ Public Class HomeController
         order = CType(ordertolist(id), ViewResult).Model
         If Session("ordernum") = Nothing Then
             Dim customerid As String
-            customerid = Generatestring("5", 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
+            customerid = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
             Session("ordernum") = customerid.ToString
             ViewBag.ordernum = customerid
             Dim total As String
@@ -279,7 +279,7 @@ Public Class HomeController
         order = CType(orderlist(id), ViewResult).Model
         If Session("ordernum") = Nothing Then
             Dim customerid As String
-            customerid = Generatestring("5", 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
+            customerid = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
             Session("ordernum") = customerid.ToString
             ViewBag.ordernum = customerid
             Dim total As String
@@ -364,7 +364,7 @@ Public Class HomeController
     Function cateringbooking(catering As cateringpackage) As ActionResult
         If Session("ordernum") = Nothing Then
             Dim customerid As String
-            customerid = Generatestring("5", 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
+            customerid = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
             Session("ordernum") = customerid.ToString
 
             Dim filepath As String = Server.MapPath("~/database/cateringtable.xml")
