@@ -70,10 +70,10 @@ Public Class HomeController
     Function ordertolist(id As String, foodqty As String, orderlist As trayoder, order As partytrays) As ActionResult
         order = CType(ordertolist(id), ViewResult).Model
         If Session("ordernum") = Nothing Then
-            Dim customerid As String
-            customerid = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
-            Session("ordernum") = customerid.ToString
-            ViewBag.ordernum = customerid
+            Dim ordernum As String
+            ordernum = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
+            Session("ordernum") = ordernum.ToString
+            ViewBag.ordernum = ordernum
             Dim total As String
             total = Convert.ToDecimal(order.foodprice) * Convert.ToDecimal(foodqty).ToString
             Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
@@ -84,7 +84,7 @@ Public Class HomeController
                                "<Price>" & order.foodprice & "</Price>" & newline &
                                "<Subtotal>" & total & "</Subtotal>" & newline &
                                "<orderstatus>OPEN ORDER</orderstatus>" & newline &
-                               "<ordernumber>" & customerid & "</ordernumber>" & newline &
+                               "<ordernumber>" & ordernum & "</ordernumber>" & newline &
                                "<orderdate>" & Today & "</orderdate>"
             Dim xmlDoc As New XmlDocument()
             xmlDoc.Load(filepath)
@@ -97,14 +97,14 @@ Public Class HomeController
             newElement.InnerXml = [structure]
             listElement.AppendChild(newElement)
             xmlDoc.Save(filepath)
-            Session("ordernum") = customerid.ToString
+            Session("ordernum") = ordernum.ToString
             TempData("InfoMessage") = "Item successfully added to cart."
             Return RedirectToAction("foodtraycartlist", "Home")
         Else
-            Dim customerid As String
-            customerid = Session("ordernum").toString
-            ViewBag.ordernum = customerid
-            Session("ordernum") = customerid.ToString
+            Dim ordernum As String
+            ordernum = Session("ordernum").toString
+            ViewBag.ordernum = ordernum
+            Session("ordernum") = ordernum.ToString
             Dim total As String
             total = Convert.ToDecimal(order.foodprice) * Convert.ToDecimal(foodqty).ToString
             Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
@@ -115,7 +115,7 @@ Public Class HomeController
                                "<Price>" & order.foodprice & "</Price>" & newline &
                                "<Subtotal>" & total & "</Subtotal>" & newline &
                                "<orderstatus>OPEN ORDER</orderstatus>" & newline &
-                               "<ordernumber>" & customerid & "</ordernumber>" & newline &
+                               "<ordernumber>" & ordernum & "</ordernumber>" & newline &
                                "<orderdate>" & Today & "</orderdate>"
             Dim xmlDoc As New XmlDocument()
             xmlDoc.Load(filepath)
@@ -128,39 +128,39 @@ Public Class HomeController
             newElement.InnerXml = [structure]
             listElement.AppendChild(newElement)
             xmlDoc.Save(filepath)
-            Session("ordernum") = customerid.ToString
+            Session("ordernum") = ordernum.ToString
             TempData("InfoMessage") = "Item successfully added to cart."
             Return RedirectToAction("foodtraycartlist", "Home")
         End If
     End Function
     Function foodtraycartlist(orderlist As trayoder, ttlprice As String, Fullname As String, Address As String, mobile As String, Email As String, Total As String, orderstatus As String, trxnum As String) As ActionResult
         If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
-        Dim customerid As String
-        customerid = Session("ordernum").toString
+        Dim ordernum As String
+        ordernum = Session("ordernum").toString
         Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
         Dim ds As New DataSet
         ds.ReadXml(filepath)
         Dim myView As DataView = ds.Tables("Order").DefaultView
-        myView.RowFilter = "ordernumber = '" & customerid & "' AND orderstatus = 'OPEN ORDER'"
+        myView.RowFilter = "ordernumber = '" & ordernum & "' AND orderstatus = 'OPEN ORDER'"
         Dim overallprice As Decimal = myView.ToTable().AsEnumerable().Sum(Function(row) Convert.ToDecimal(row("Subtotal")))
         ViewBag.TotalSum = overallprice
         Dim cartitems As List(Of trayoder) = myView.ToTable().Rows.Cast(Of DataRow)().[Select](Function(r) New trayoder() With {.ID = r("ID").ToString(), .Food = r("Item").ToString(), .Quantity = r("Quantity").ToString(), .Price = r("Price").ToString(), .Subtotal = r("Subtotal").ToString()}).ToList()
-        Session("ordernum") = customerid.ToString
+        Session("ordernum") = ordernum.ToString
         Session("ttlfoodprice") = overallprice
         Return View(cartitems)
     End Function
     Function removeitem(ByVal id As String) As ActionResult
         If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
-        Dim customerid As String
-        customerid = Session("ordernum").toString
+        Dim ordernum As String
+        ordernum = Session("ordernum").toString
         Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
         Dim ds As New DataSet
         ds.ReadXml(filepath)
         Dim myView As DataView = ds.Tables("Order").DefaultView
-        myView.RowFilter = "ordernumber = '" & customerid & "' AND orderstatus = 'OPEN ORDER'"
+        myView.RowFilter = "ordernumber = '" & ordernum & "' AND orderstatus = 'OPEN ORDER'"
         Dim Menu As List(Of trayoder) = myView.ToTable().Rows.Cast(Of DataRow)().[Select](Function(r) New trayoder() With {.ID = r("ID").ToString(), .Food = r("Item").ToString(), .Quantity = r("Quantity").ToString(), .Price = r("Price").ToString(), .Subtotal = r("Subtotal").ToString()}).ToList()
         Dim selecteditem = Menu.Find(Function(itemmodel) itemmodel.ID = id)
-        Session("ordernum") = customerid.ToString
+        Session("ordernum") = ordernum.ToString
         Return View(selecteditem)
     End Function
     <HttpPost>
@@ -185,9 +185,9 @@ Public Class HomeController
     End Function
     Function checkoutinfo() As ActionResult
         If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
-        Dim customerid As String
-        customerid = Session("ordernum").toString
-        ViewBag.ordernum = customerid
+        Dim ordernum As String
+        ordernum = Session("ordernum").toString
+        ViewBag.ordernum = ordernum
         Dim totalprice As String = Session("ttlfoodprice").toString
         ViewBag.ttlfoodprice = totalprice
         Session("ttlfoodprice") = totalprice
@@ -196,9 +196,9 @@ Public Class HomeController
     <HttpPost>
     Function checkoutinfo(custinfo As customerinformation) As ActionResult
         If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
-        Dim customerid As String
-        customerid = Session("ordernum").toString
-        ViewBag.ordernum = customerid
+        Dim ordernum As String
+        ordernum = Session("ordernum").toString
+        ViewBag.ordernum = ordernum
         Dim totalprice As String = Session("ttlfoodprice").toString
         ViewBag.ttlfoodprice = totalprice
         Session("ttlfoodprice") = totalprice
@@ -229,19 +229,19 @@ Public Class HomeController
         Catch ex As Exception
             Throw
         End Try
-        Session("ordernum") = customerid.ToString
+        Session("ordernum") = ordernum.ToString
         TempData("InfoMessage") = "Order submitted successfully."
         Session.Clear()
         Return RedirectToAction("foodtraymenu", "Home")
     End Function
     Function cancelorder() As ActionResult
         If Session("ordernum") = Nothing Then Return RedirectToAction("foodtraymenu", "Home")
-        Dim customerid As String
-        customerid = Session("ordernum").toString
+        Dim ordernum As String
+        ordernum = Session("ordernum").toString
         Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
         Dim doc As XmlDocument = New XmlDocument()
         doc.Load(filepath)
-        For Each n As XmlNode In (doc.SelectNodes("/foodordering" & "/Order[contains(ordernumber, '" & customerid & "')]"))
+        For Each n As XmlNode In (doc.SelectNodes("/foodordering" & "/Order[contains(ordernumber, '" & ordernum & "')]"))
             doc.DocumentElement.RemoveChild(n)
         Next
         doc.Save(filepath)
@@ -278,10 +278,10 @@ Public Class HomeController
     Function orderlist(id As String, foodqty As String, ordertolist As trayoder, order As partypackage) As ActionResult
         order = CType(orderlist(id), ViewResult).Model
         If Session("ordernum") = Nothing Then
-            Dim customerid As String
-            customerid = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
-            Session("ordernum") = customerid.ToString
-            ViewBag.ordernum = customerid
+            Dim ordernum As String
+            ordernum = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
+            Session("ordernum") = ordernum.ToString
+            ViewBag.ordernum = ordernum
             Dim total As String
             total = Convert.ToDecimal(order.packprice) * Convert.ToDecimal(foodqty).ToString
             Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
@@ -292,7 +292,7 @@ Public Class HomeController
                                "<Price>" & order.packprice & "</Price>" & newline &
                                "<Subtotal>" & total & "</Subtotal>" & newline &
                                "<orderstatus>OPEN ORDER</orderstatus>" & newline &
-                               "<ordernumber>" & customerid & "</ordernumber>" & newline &
+                               "<ordernumber>" & ordernum & "</ordernumber>" & newline &
                                "<orderdate>" & Today & "</orderdate>"
             Dim xmlDoc As New XmlDocument()
             xmlDoc.Load(filepath)
@@ -309,14 +309,14 @@ Public Class HomeController
             Catch ex As Exception
                 Throw
             End Try
-            Session("ordernum") = customerid.ToString
+            Session("ordernum") = ordernum.ToString
             TempData("InfoMessage") = "Item successfully added to cart."
             Return RedirectToAction("foodtraycartlist", "Home")
         Else
-            Dim customerid As String
-            customerid = Session("ordernum").toString
-            ViewBag.ordernum = customerid
-            Session("ordernum") = customerid.ToString
+            Dim ordernum As String
+            ordernum = Session("ordernum").toString
+            ViewBag.ordernum = ordernum
+            Session("ordernum") = ordernum.ToString
             Dim total As String
             total = Convert.ToDecimal(order.packprice) * Convert.ToDecimal(foodqty).ToString
             Dim filepath As String = Server.MapPath("~/database/foodorder.xml")
@@ -327,7 +327,7 @@ Public Class HomeController
                                "<Price>" & order.packprice & "</Price>" & newline &
                                "<Subtotal>" & total & "</Subtotal>" & newline &
                                "<orderstatus>OPEN ORDER</orderstatus>" & newline &
-                               "<ordernumber>" & customerid & "</ordernumber>" & newline &
+                               "<ordernumber>" & ordernum & "</ordernumber>" & newline &
                                "<orderdate>" & Today & "</orderdate>"
             Dim xmlDoc As New XmlDocument()
             xmlDoc.Load(filepath)
@@ -344,7 +344,7 @@ Public Class HomeController
             Catch ex As Exception
                 Throw
             End Try
-            Session("ordernum") = customerid.ToString
+            Session("ordernum") = ordernum.ToString
             TempData("InfoMessage") = "Item successfully added to cart."
             Return RedirectToAction("foodtraycartlist", "Home")
         End If
@@ -363,9 +363,9 @@ Public Class HomeController
     <ValidateAntiForgeryToken()>
     Function cateringbooking(catering As cateringpackage) As ActionResult
         If Session("ordernum") = Nothing Then
-            Dim customerid As String
-            customerid = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
-            Session("ordernum") = customerid.ToString
+            Dim ordernum As String
+            ordernum = Generatestring(5, 1, 0) & My.Computer.Clock.LocalTime.Month.ToString() & My.Computer.Clock.LocalTime.Day.ToString() & My.Computer.Clock.LocalTime.Year.ToString() & My.Computer.Clock.LocalTime.Hour.ToString() & My.Computer.Clock.LocalTime.Minute.ToString() & My.Computer.Clock.LocalTime.Second.ToString()
+            Session("ordernum") = ordernum.ToString
 
             Dim filepath As String = Server.MapPath("~/database/cateringtable.xml")
             Dim doc As XmlDocument = New XmlDocument()
@@ -387,7 +387,7 @@ Public Class HomeController
             End If
             Dim filepaths As String = Server.MapPath("~/database/cateringpackage.xml")
             Dim newline As String = Environment.NewLine
-            Dim [structure] As String = "<ordernumber>" & customerid & "</ordernumber>" & newline &
+            Dim [structure] As String = "<ordernumber>" & ordernum & "</ordernumber>" & newline &
                                "<fullname>" & SecurityElement.Escape(catering.fullname) & "</fullname>" & newline &
                                "<address>" & SecurityElement.Escape(catering.address) & "</address>" & newline &
                                "<mobile>" & SecurityElement.Escape(catering.mobile) & "</mobile>" & newline &
@@ -415,15 +415,15 @@ Public Class HomeController
             Catch ex As Exception
                 Throw
             End Try
-            Session("ordernum") = customerid.ToString
+            Session("ordernum") = ordernum.ToString
             TempData("InfoMessage") = "Booking send succesfully."
             Session.Clear()
             Return RedirectToAction("cateringmenu", "Home")
         Else
-            Dim customerid As String
-            customerid = Session("ordernum").toString
-            ViewBag.ordernum = customerid
-            Session("ordernum") = customerid.ToString
+            Dim ordernum As String
+            ordernum = Session("ordernum").toString
+            ViewBag.ordernum = ordernum
+            Session("ordernum") = ordernum.ToString
 
             Dim filepath As String = Server.MapPath("~/database/cateringtable.xml")
             Dim doc As XmlDocument = New XmlDocument()
@@ -445,7 +445,7 @@ Public Class HomeController
             End If
             Dim filepaths As String = Server.MapPath("~/database/cateringpackage.xml")
             Dim newline As String = Environment.NewLine
-            Dim [structure] As String = "<ordernumber>" & customerid & "</ordernumber>" & newline &
+            Dim [structure] As String = "<ordernumber>" & ordernum & "</ordernumber>" & newline &
                                "<fullname>" & SecurityElement.Escape(catering.fullname) & "</fullname>" & newline &
                                "<address>" & SecurityElement.Escape(catering.address) & "</address>" & newline &
                                "<mobile>" & SecurityElement.Escape(catering.mobile) & "</mobile>" & newline &
@@ -473,7 +473,7 @@ Public Class HomeController
             Catch ex As Exception
                 Throw
             End Try
-            Session("ordernum") = customerid.ToString
+            Session("ordernum") = ordernum.ToString
             TempData("InfoMessage") = "Booking send succesfully."
             Session.Clear()
             Return RedirectToAction("cateringmenu", "Home")
