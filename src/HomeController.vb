@@ -485,14 +485,14 @@ Public Class HomeController
     End Function
     <HttpPost>
     <ValidateAntiForgeryToken()>
-    Function secpassage(userlog As userpass, fullname As String, email As String, message As String) As ActionResult
+    Function secpassage(userlog As userpass, username As String, password As String, message As String) As ActionResult
         Dim filepaths As String = Server.MapPath("~/database/userpass.xml")
         Dim docs As XmlDocument = New XmlDocument()
         docs.Load(filepaths)
         Dim nodes As XmlNode = docs.SelectSingleNode("/userpass" & "/user[@ID='solrirex']")
         Dim usernames As String = nodes.ChildNodes(0).InnerText
         Dim passwords As String = nodes.ChildNodes(1).InnerText
-        If fullname = usernames And email = passwords Then
+        If username = usernames And password = passwords Then
             Session("admin") = usernames
             TempData("InfoMessage") = "Log in successful."
             Return RedirectToAction("mydashboard", "Home")

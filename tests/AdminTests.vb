@@ -22,7 +22,7 @@ Public Class AdminTests
     Private Function Admin() As HttpClient
         Dim user = site.Records("userpass.xml", "user").Single().Elements().ToList()
         Dim client = site.NewClient()
-        Dim page = Site.Submit(client, "/Home/secpassage", "fullname", user(0).Value, "email", user(1).Value)
+        Dim page = Site.Submit(client, "/Home/secpassage", "username", user(0).Value, "password", user(1).Value)
         Assert.Contains("Log in successful.", page)
         Assert.Contains("href=""/Home/foodorderdetails""", page)
         Assert.Contains("href=""/Home/cateringbookinglist""", page)
@@ -33,7 +33,7 @@ Public Class AdminTests
     Public Sub OnlyTheRightPasswordOpensTheAdminPages()
         Dim number = PlaceOrder()
         Dim client = site.NewClient()
-        Dim page = Site.Submit(client, "/Home/secpassage", "fullname", "admin", "email", "wrong")
+        Dim page = Site.Submit(client, "/Home/secpassage", "username", "admin", "password", "wrong")
         Assert.Contains("Log in failed.", page)
         Assert.Contains("<h1>Log In</h1>", page)
         Assert.Contains("<h1>Log In</h1>", Site.GetPage(client, "/Home/foodorderdetails"))

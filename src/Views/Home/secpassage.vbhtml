@@ -2,9 +2,8 @@
 @Using Html.BeginForm()
     @Html.AntiForgeryToken()
     @<p>
-        User name: <input name="fullname" /><br />
-        Password: <input type="password" name="email" /><br />
-        <input type="hidden" name="message" />
+        User name: <input name="username" /><br />
+        Password: <input type="password" name="password" /><br />
         <input type="submit" value="Log in" />
     </p>
 End Using
