@@ -158,8 +158,8 @@ Public Class HomeController
         ds.ReadXml(filepath)
         Dim myView As DataView = ds.Tables("Order").DefaultView
         myView.RowFilter = "ordernumber = '" & ordernum & "' AND orderstatus = 'OPEN ORDER'"
-        Dim Menu As List(Of trayoder) = myView.ToTable().Rows.Cast(Of DataRow)().[Select](Function(r) New trayoder() With {.ID = r("ID").ToString(), .Food = r("Item").ToString(), .Quantity = r("Quantity").ToString(), .Price = r("Price").ToString(), .Subtotal = r("Subtotal").ToString()}).ToList()
-        Dim selecteditem = Menu.Find(Function(itemmodel) itemmodel.ID = id)
+        Dim cartitems As List(Of trayoder) = myView.ToTable().Rows.Cast(Of DataRow)().[Select](Function(r) New trayoder() With {.ID = r("ID").ToString(), .Food = r("Item").ToString(), .Quantity = r("Quantity").ToString(), .Price = r("Price").ToString(), .Subtotal = r("Subtotal").ToString()}).ToList()
+        Dim selecteditem = cartitems.Find(Function(itemmodel) itemmodel.ID = id)
         Session("ordernum") = ordernum.ToString
         Return View(selecteditem)
     End Function
